@@ -209,3 +209,14 @@ Partial Friend NotInheritable Class MySettings
         End Set
     End Property
 End Class
+
+Namespace My
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute()> _
+    Friend Module MySettingsProperty
+        Friend ReadOnly Property Settings() As Global.GarbeRen.Dispatch.MySettings
+            Get
+                Return Global.GarbeRen.Dispatch.MySettings.Default
+            End Get
+        End Property
+    End Module
+End Namespace
