@@ -96,9 +96,9 @@ Public Class MainWindow
     End Sub
 
     ''' <summary>
-    ''' Any exception is swallowed, such as an unreachable queue folder. Each refresh empties its
-    ''' list first, so the list that throws is left empty and the later ones keep their old
-    ''' contents.
+    ''' Any exception, such as an unreachable queue folder, is shown in a message. Each refresh
+    ''' empties its list first, so the list that throws is left empty and the later ones keep their
+    ''' old contents.
     ''' </summary>
     Private Sub RefreshAll()
         Try
@@ -107,7 +107,7 @@ Public Class MainWindow
             RefreshInProcess()
             RefreshPending()
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "Refresh Jobs", MessageBoxButton.OK, MessageBoxImage.Error)
         End Try
     End Sub
 

@@ -256,11 +256,12 @@ Namespace Views
 
         Private Function OkCommand_CanExecute(obj As Object) As Boolean
             ' An empty notify address is allowed. Only a non-empty address that fails validation
-            ' disables OK and sets the error text.
+            ' disables OK and sets the error text; otherwise the error text is cleared.
             If Not String.IsNullOrEmpty(DefaultNotifyEmailAddress) AndAlso Not Common.Tools.ValidateEmailAddress(DefaultNotifyEmailAddress) Then
                 ErrorMessage = "Invalid email format."
                 Return False
             Else
+                ErrorMessage = ""
                 Return True
             End If
         End Function
