@@ -174,18 +174,16 @@ Public Class MainWindow
     End Function
 
     Private Sub AboutCommand_Execute(obj As Object)
-        Dim appVersion As String = ""
-        appVersion = System.Reflection.Assembly.GetExecutingAssembly().GetName().Version.ToString
+        Dim appVersion As String = System.Reflection.Assembly.GetExecutingAssembly().GetName().Version.ToString
         appVersion = appVersion.Substring(0, appVersion.LastIndexOf("."))
-        ' Holds the release-notes address passed to About. Any platform other than
-        ' GarbeRenPlatform.AutoCAD keeps this default.
-        Dim productName As String = "https://help.vendor.example/garberen/release-notes/"
+        ' Any platform other than GarbeRenPlatform.AutoCAD keeps this default.
+        Dim releaseNotesUrl As String = "https://help.vendor.example/garberen/release-notes/"
         If My.Settings.GarbeRenPlatform = GarbeRenPlatform.AutoCAD Then
-            productName = "https://help.vendor.example/garberenaca/release-notes/"
+            releaseNotesUrl = "https://help.vendor.example/garberenaca/release-notes/"
         ElseIf My.Settings.GarbeRenPlatform = GarbeRenPlatform.Revit Then
-            productName = "https://help.vendor.example/garberen/release-notes/"
+            releaseNotesUrl = "https://help.vendor.example/garberen/release-notes/"
         End If
-        Dim win As New Common.Views.About(lv, appVersion, QlmSettingsFilePath, productName, True)
+        Dim win As New Common.Views.About(lv, appVersion, QlmSettingsFilePath, releaseNotesUrl, True)
         win.ShowDialog()
     End Sub
 
