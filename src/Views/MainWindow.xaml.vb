@@ -265,9 +265,8 @@ Public Class MainWindow
         win.JobLocation = My.Settings.DefaultJobLocation
         If win.ShowDialog() = True Then
 
-            Dim xDoc As New XDocument
             ' Encoding and standalone are Nothing, so the declaration carries only the version.
-            xDoc = New XDocument(New XDeclaration("1.0", Nothing, Nothing))
+            Dim xDoc As New XDocument(New XDeclaration("1.0", Nothing, Nothing))
             Dim xJobRoot As New XElement("GarbeRenDispatchNote")
 
             ' Boolean attributes are written as "true" or "false".
@@ -288,8 +287,7 @@ Public Class MainWindow
             Dim xFiles As New XElement("FileLocations")
             ' Only the job file's full path is recorded. fiJob must be set whenever the dialog
             ' returns True.
-            Dim xFB As XElement = New XElement("Job", win.fiJob.FullName)
-            xFiles.Add(xFB)
+            xFiles.Add(New XElement("Job", win.fiJob.FullName))
             xJobRoot.Add(xFiles)
 
             xDoc.Add(xJobRoot)
