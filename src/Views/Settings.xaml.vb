@@ -205,15 +205,6 @@ Namespace Views
         End Sub
 
         Private Sub EmailSettings_Click(ByVal sender As Object, e As RoutedEventArgs)
-            Dim useSsl As Boolean = False
-            Try
-                Dim rSslString As String = EmailUseSSL
-                If Not String.IsNullOrEmpty(rSslString) Then
-                    useSsl = CBool(rSslString)
-                End If
-            Catch ex As Exception
-            End Try
-
             ' The dialog is seeded with the current values so it opens showing what is already
             ' stored.
             Dim w As New GarbeRen.Common.Views.EmailSettings(EmailServerName, EmailPort, EmailAddress, EmailPassword, EmailUseSSL)
@@ -227,7 +218,7 @@ Namespace Views
                     EmailPassword = w.EmailPassword
                     ' Errors from any of these assignments land in the catch below. Assignments
                     ' made before the failing one stay applied, since nothing is rolled back.
-                    EmailUseSSL = CBool(w.UseSSL.ToString)
+                    EmailUseSSL = w.UseSSL
                 Catch ex As Exception
                     ' The exception text is shown together with a hint to run Revit as
                     ' administrator.
